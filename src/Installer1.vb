@@ -101,8 +101,8 @@ Imports System.IO
 	End Sub
 	Public Function GetFileName(ByVal FileSpec As String) As String
 		' Returns the text after the last backslash, e.g. "C:\App\Data\a.def" gives "a.def". With
-		' no backslash, Left gets -1 and raises an error. An empty FileSpec returns Nothing.
-		If Len(FileSpec) Then Return StrReverse(Left(StrReverse(FileSpec), InStr(1, StrReverse(FileSpec), "\") - 1))
+		' no backslash, it returns the whole FileSpec. An empty FileSpec returns Nothing.
+		If Len(FileSpec) Then Return StrReverse(Left(StrReverse(FileSpec), InStr(1, StrReverse(FileSpec) & "\", "\") - 1))
 	End Function
 #End Region
 

@@ -43,4 +43,12 @@ Public Class InstallerTests
 		Assert.Equal(target, InstallationPath())
 		Assert.False(Directory.Exists(target & "System Definitions"))
 	End Sub
+
+	<Fact>
+	Public Sub GetFileNameTakesTheTextAfterTheLastBackslash()
+		Dim installer As New ClassLibrary1.Installer1()
+		Assert.Equal("a.def", installer.GetFileName("C:\App\Data\a.def"))
+		Assert.Equal("a.def", installer.GetFileName("a.def"))
+		Assert.Null(installer.GetFileName(""))
+	End Sub
 End Class
