@@ -38,8 +38,7 @@ Imports System.IO
 		MyBase.Install(stateSaver)
 
 		Dim targetDir As String = Me.Context.Parameters("TargetDir")
-		Dim sourceDir As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-		sourceDir = Me.Context.Parameters("SourceDir")
+		Dim sourceDir As String = Me.Context.Parameters("SourceDir")
 
 		Dim regKey As Microsoft.Win32.RegistryKey
 
