@@ -65,11 +65,11 @@ Imports System.IO
 
 		' Registry key names ignore case, so this key matches the "EASEFocus.ProjectFile" value
 		' written for .fcs.
-		regKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("EASEFOCUS.ProjectFile\Shell\Open with EASEFOCUS\" & "command")
+		regKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("EASEFOCUS.ProjectFile\Shell\Open with EASEFOCUS\command")
 		' targetDir is joined to the exe name with no separator, so the TargetDir parameter must
 		' end with a backslash. The path and %1 are quoted so paths with spaces arrive as one
 		' argument each.
-		regKey.SetValue("", """" & targetDir + "EASEFocus.exe" & """" & " " & """%1" & """")
+		regKey.SetValue("", """" & targetDir + "EASEFocus.exe"" ""%1""")
 		regKey.Close()
 
 		regKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("EASEFOCUS.ProjectFile\DefaultIcon")
